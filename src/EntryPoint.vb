@@ -18,6 +18,7 @@ Module EntryPoint
         ' "filefrom=a.pdf" } becomes "cmd=pdfview; filefrom=a.pdf" and yields two entries.
         _CommandLineDictionary = ParseCommandLine(Join(cmdArgs, " "), ";", "=")
         LoadIncomingCommand()
+        ProcessIncomingCommand()
         Dim PassCommand As String = _ProcessParms("cmd").ToLower
 
         Application.Run(_mainForm)

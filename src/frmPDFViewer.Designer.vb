@@ -178,7 +178,9 @@ Partial Class frmPDFViewer
         'VScrollBar1
         '
         Me.VScrollBar1.Dock = System.Windows.Forms.DockStyle.Right
+        Me.VScrollBar1.LargeChange = 1
         Me.VScrollBar1.Location = New System.Drawing.Point(766, 65)
+        Me.VScrollBar1.Minimum = 1
         Me.VScrollBar1.Name = "VScrollBar1"
         Me.VScrollBar1.Size = New System.Drawing.Size(18, 497)
         Me.VScrollBar1.TabIndex = 2

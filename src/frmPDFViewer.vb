@@ -223,13 +223,13 @@ Public Class frmPDFViewer
 
     End Sub
 
-    Private Sub VScrollBar1_Scroll(ByVal sender As Object, ByVal e As System.Windows.Forms.ScrollEventArgs)
+    Private Sub VScrollBar1_Scroll(ByVal sender As Object, ByVal e As System.Windows.Forms.ScrollEventArgs) Handles VScrollBar1.Scroll
         QSSNETPDFView1.LastPageNumber = QSSNETPDFView1.CurrentPageNumber
         QSSNETPDFView1.CurrentPageNumber = VScrollBar1.Value
         QSSNETPDFView1.DisplayCurrentPage()
     End Sub
 
-    Private Sub QSSNETPDFView1_PageChange(ByVal PageInfo As String)
+    Private Sub QSSNETPDFView1_PageChange(ByVal PageInfo As String) Handles QSSNETPDFView1.PageChange
         ToolTip1.SetToolTip(VScrollBar1, PageInfo)
     End Sub
 
