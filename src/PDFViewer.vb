@@ -256,7 +256,7 @@ Public Class PDFViewer
         If _PDFPageCount < 1 Then Return ""
         Try
             If _UseXPDF Then
-                Return RunProgram("pdftotext", String.Format("-f {0} -l {0} -enc UTF-8 ""{1}"" -", PageNumber, LocalFileName))
+                Return RunProgram("pdftotext", String.Format("-f {0} -l {0} -enc UTF-8 -nopgbrk ""{1}"" -", PageNumber, LocalFileName))
             End If
             Dim TextFile As String = TempFileName()
             ConvertPDF.GhostScript.Run({"-sDEVICE=txtwrite", "-dFirstPage=" & PageNumber, "-dLastPage=" & PageNumber, "-sOutputFile=" + TextFile, LocalFileName})
