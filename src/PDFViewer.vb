@@ -142,7 +142,6 @@ Public Class PDFViewer
             _PDFPageCount = Reader.NumberOfPages
             Reader.Close()
         Catch ex As Exception
-            _PageWidths.Clear()
             tvBookmarks.Nodes.Clear()
             Return
         End Try
