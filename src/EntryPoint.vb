@@ -208,8 +208,11 @@ Module EntryPoint
                 Dim sr As StreamReader = File.OpenText(ExceptionFilename)
                 Dim s As String = sr.ReadLine()
                 _FullFileInfo = ""
-                ' On an empty file s is Nothing here, the outer Catch handles it, and nothing is
-                ' sent.
+                ' On an empty file s is Nothing here: the reader is closed and nothing is sent.
+                If s Is Nothing Then
+                    sr.Close()
+                    Return False
+                End If
                 _FullFileInfo += s.Trim + vbCrLf
                 Dim FileCurListing As Boolean = True
                 Dim counter As Integer = 0
@@ -339,6 +342,7 @@ Module EntryPoint
                         "App:" + AppModule + "  Mod:" + MODULELOC + "Send fail", MESSAGE, _ProcessParms("displayseconds"), _
                         _ProcessParms("printername"))
                     End If
+                    response.Close()
 
                 Catch ex As Exception
                     _LogFile.AddRow(_ProcessParms("cmd"), _ProcessParms("filefromtype"), _ProcessParms("filefrom"), _ProcessParms("filefrompath"), _

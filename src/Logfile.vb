@@ -14,6 +14,7 @@ Public Class LogFile
     End Property
 
     Private _ds As System.Data.DataSet
+    Private _ReadFailed As Boolean = False
     ''' <summary>
     ''' SetupFile must run first, because _ds is Nothing until then.
     ''' </summary>
@@ -112,22 +113,24 @@ Public Class LogFile
     End Sub
 
     Public Sub WriteFile()
-        Dim sw As IO.StreamWriter
+        Dim sw As IO.StreamWriter = Nothing
         Dim xmlWriter As System.Xml.Serialization.XmlSerializer
         Try
-            ' The whole DataSet is written each time, replacing the file's contents.
+            ' The whole DataSet is written each time, replacing the file's contents, but a file that
+            ' ReadFile could not load is kept as it is, so its history is not lost.
+            If _ReadFailed Then Exit Sub
             sw = New IO.StreamWriter(_FileName)
             xmlWriter = New System.Xml.Serialization.XmlSerializer(_ds.GetType())
             xmlWriter.Serialize(sw, _ds)
             sw.Close()
         Catch ex As Exception
-
+            If sw IsNot Nothing Then sw.Close()
         End Try
     End Sub
 
     Public Sub ReadFile()
         Dim xmlReader As System.Xml.Serialization.XmlSerializer
-        Dim fs As System.IO.FileStream
+        Dim fs As System.IO.FileStream = Nothing
         Try
             If System.IO.File.Exists(_FileName) = True Then
                 xmlReader = New System.Xml.Serialization.XmlSerializer(_ds.GetType())
@@ -139,7 +142,8 @@ Public Class LogFile
                 AddNewColumns()
             End If
         Catch ex As Exception
-
+            If fs IsNot Nothing Then fs.Close()
+            _ReadFailed = True
         End Try
     End Sub
 End Class

@@ -49,6 +49,20 @@ Public Class StartTests
     End Sub
 
     <Fact>
+    Public Sub ALogThatCannotBeReadIsKeptAsItIs()
+        Dim LogName As String = Path.Combine(NewFolder(), "qssnetutl_log.xml")
+        Dim Damaged As String = "<DataSet><Data><cmd>pdfview</cmd><filefrom>old.pdf"
+        File.WriteAllText(LogName, Damaged)
+        EntryPoint._CommandLineDictionary = EntryPoint.ParseCommandLine("cmd=displaymessage;logpath=" + Path.GetDirectoryName(LogName))
+        EntryPoint._ProcessParms = New Dictionary(Of String, String)
+        EntryPoint.LoadIncomingCommand()
+        EntryPoint._LogFile = New LogFile
+        EntryPoint.ProcessIncomingCommand()
+
+        Assert.Equal(Damaged, File.ReadAllText(LogName))
+    End Sub
+
+    <Fact>
     Public Sub ClosingSavesTheBoundsThatTheNextStartRestores()
         Dim Settings = Global.PeldaDor.My.MySettings.Default
         Settings.frmPDFViewerLeft = 40
