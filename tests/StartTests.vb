@@ -53,9 +53,7 @@ Public Class StartTests
         Dim LogName As String = Path.Combine(NewFolder(), "qssnetutl_log.xml")
         Dim Damaged As String = "<DataSet><Data><cmd>pdfview</cmd><filefrom>old.pdf"
         File.WriteAllText(LogName, Damaged)
-        EntryPoint._CommandLineDictionary = EntryPoint.ParseCommandLine("cmd=displaymessage;logpath=" + Path.GetDirectoryName(LogName))
-        EntryPoint._ProcessParms = New Dictionary(Of String, String)
-        EntryPoint.LoadIncomingCommand()
+        LoadCommand("cmd=displaymessage;logpath=" + Path.GetDirectoryName(LogName))
         EntryPoint._LogFile = New LogFile
         EntryPoint.ProcessIncomingCommand()
 

@@ -48,12 +48,19 @@ Friend Module Viewer
     End Function
 
     ''' <summary>
-    ''' Loads the command line as main does and shows a new viewer with it.
+    ''' Loads the command line into _ProcessParms as main does.
     ''' </summary>
-    Friend Function Open(ByVal CommandLine As String) As frmPDFViewer
+    Friend Sub LoadCommand(ByVal CommandLine As String)
         EntryPoint._CommandLineDictionary = EntryPoint.ParseCommandLine(CommandLine)
         EntryPoint._ProcessParms = New Dictionary(Of String, String)
         EntryPoint.LoadIncomingCommand()
+    End Sub
+
+    ''' <summary>
+    ''' Loads the command line as main does and shows a new viewer with it.
+    ''' </summary>
+    Friend Function Open(ByVal CommandLine As String) As frmPDFViewer
+        LoadCommand(CommandLine)
         Open = New frmPDFViewer
         Open.Show()
         Application.DoEvents()
