@@ -3,7 +3,7 @@ Imports System.Diagnostics
 
 
 Public Class frmPDFViewer
-    Private Sub Form1_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
+    Private Sub frmPDFViewer_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         Try
             Dim proc1() As Diagnostics.Process
             proc1 = Diagnostics.Process.GetProcessesByName("qssnethelp")
@@ -55,7 +55,7 @@ Public Class frmPDFViewer
     End Sub
 
 
-    Private Sub Form1_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub frmPDFViewer_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Try
             ' set default form location
             Me.Top = 0
@@ -140,9 +140,9 @@ Public Class frmPDFViewer
         Catch ex As Exception
 
         End Try
-    End Sub 'Form1_Load
+    End Sub 'frmPDFViewer_Load
 
-    Private Sub btnSelect_Click_1(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnSelect.Click
+    Private Sub btnSelect_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnSelect.Click
         QSSNETPDFView1.SelectFile()
         txtFile.Text = QSSNETPDFView1.FileName
         ' As in Load, this must follow the text change that re-enables btnOpen.
