@@ -169,11 +169,11 @@ Public Class frmPDFViewer
 
     Private Sub ShowText()
 
-        Dim ih As New frmShowText
-        ih.txtText.Text = QSSNETPDFView1.OCRCurrentPage()
-        ih.ShowDialog()
+        Dim TextForm As New frmShowText
+        TextForm.txtText.Text = QSSNETPDFView1.OCRCurrentPage()
+        TextForm.ShowDialog()
         ' A form shown with ShowDialog is not disposed when it closes, so it is disposed here.
-        ih.Dispose()
+        TextForm.Dispose()
 
     End Sub
 
