@@ -19,7 +19,6 @@ Module EntryPoint
         _CommandLineDictionary = ParseCommandLine(Join(cmdArgs, " "), ";", "=")
         LoadIncomingCommand()
         ProcessIncomingCommand()
-        Dim PassCommand As String = _ProcessParms("cmd").ToLower
 
         Application.Run(_mainForm)
     End Sub
