@@ -166,11 +166,11 @@ Module EntryPoint
                         CCDictionary.Add(CCParmArray(0).ToLower, CCParmArray(1).ToLower)
                     End If
                 Catch ex As Exception
-                    Throw New Exception("Error parsing the command parms: " + ex.Message.ToString)
+                    Throw New Exception("Error parsing the command parms: " + ex.Message)
                 End Try
             Next
         Catch ex As Exception
-            Throw New Exception("Error parsing the command line Set: " + ex.Message.ToString)
+            Throw New Exception("Error parsing the command line Set: " + ex.Message)
         End Try
         Return CCDictionary
     End Function
