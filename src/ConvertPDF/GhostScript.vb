@@ -2,7 +2,7 @@ Imports System.Runtime.InteropServices
 Imports System.Drawing
 
 Namespace ConvertPDF
-#Region "Struktur"
+#Region "Native structure"
     ''' <summary>
     ''' Sequential layout keeps the field order for native marshalling. The two IntPtr fields point
     ''' to native strings.
@@ -15,7 +15,7 @@ Namespace ConvertPDF
         Public intRevisionDate As Integer
     End Structure
 #End Region
-#Region "Enumeration"
+#Region "Structure"
 
     Public Structure GhostScriptRevision
         Public ProductInformation As String
